@@ -107,7 +107,7 @@ namespace WelraVan
 	
 	// Summary:
 	//     Event Provider Class.
-	sealed class __xnDialogs_EventProvider : __xnDialogs_Event, IDisposable
+	sealed partial class __xnDialogs_EventProvider : __xnDialogs_Event, IDisposable
 	{
 	
 		// Summary:

@@ -40,7 +40,7 @@ namespace WelraVan
     
     // Summary:
     //     Event Provider Class.
-    sealed class __xnTimer_EventProvider : __xnTimer_Event, IDisposable
+    sealed partial class __xnTimer_EventProvider : __xnTimer_Event, IDisposable
     {
     
         // Summary:

@@ -17,5 +17,9 @@ namespace NorvoRa
         public virtual extern void ClearError();
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6003001c)]
         public virtual extern void Finalize();
+        [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
+        public virtual extern void add_OnError(__xnErrors_OnErrorEventHandler handler);
+        [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
+        public virtual extern void remove_OnError(__xnErrors_OnErrorEventHandler handler);
     }
 }
