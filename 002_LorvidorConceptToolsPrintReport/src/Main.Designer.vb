@@ -45,6 +45,7 @@ Partial Class Main
         Me.LogList.MultiSelect = false
         Me.LogList.Name = "LogList"
         Me.LogList.Size = New System.Drawing.Size(817, 348)
+        Me.LogList.StateImageList = Me.LogImageList
         Me.LogList.TabIndex = 2
         Me.LogList.UseCompatibleStateImageBehavior = false
         Me.LogList.View = System.Windows.Forms.View.Details
