@@ -410,7 +410,7 @@ Public MustInherit Class Warehouse
     '''     Get material info base on extMaterial param
     ''' </summary>
     ''' <param name="extMaterial">ExtMaterial comme ref the material table</param>
-    Public Function GetMaterialInfo(extMaterial As String, ByRef material As String, ByRef description As String, mapsp As Double) As Boolean
+    Public Function GetMaterialInfo(extMaterial As String, ByRef material As String, ByRef description As String, ByRef mapsp As Double) As Boolean
         Try
             Dim tab As DataTable
             Using cn = New SqlConnection(Main.ConnectionString)
@@ -462,7 +462,7 @@ Public MustInherit Class Warehouse
                 query.Columns.Add("ARINV", DateTime.Now)
                 query.Columns.Add("ARDES", desart)
                 ' Left(100) keeps the combined code and description within 100 characters.
-                query.Columns.Add("ARCDR", $"{cdart} - {desart})".Left(100))
+                query.Columns.Add("ARCDR", $"{cdart} - {desart}".Left(100))
                 query.Columns.Add("ARSD2", True)
                 query.Columns.Add("ARCLA", "LM")
                 query.Columns.Add("ARUMS", "KG")

@@ -82,7 +82,7 @@ class Session
                 Send(reply.ToArray());
             }
         }
-        catch (Exception ex) when (ex is IOException || ex is NotSupportedException)
+        catch (Exception ex)
         {
             Console.Error.WriteLine($"connection closed: {ex.Message}");
         }

@@ -146,7 +146,7 @@ Namespace Warehouses
 
             ' One valid configuration is enough to suppress the alert.
             Dim configurationValid As Boolean = False
-            For Each configuration In _configurationCheck
+            For Each configuration As KeyValuePair(Of Integer, Boolean) In _configurationCheck
                 configurationValid = configurationValid Or configuration.Value
             Next
 
