@@ -1,11 +1,9 @@
+' Stand-in for the report control, an ActiveX report renderer and printer that can't be had
+' here. Execute opens the layout file it was given, as the control does, and instead of
+' printing writes one line to standard output: the file, the printer and the parameters set.
 Imports System.ComponentModel
 Imports System.Windows.Forms
 
-''' <summary>
-''' Stand-in for the report control, an ActiveX report renderer and printer that can't be had
-''' here. Execute opens the layout file it was given, as the control does, and instead of
-''' printing writes one line to standard output: the file, the printer and the parameters set.
-''' </summary>
 Public Class AxReportManX
     Inherits Control
     Implements ISupportInitialize
