@@ -192,7 +192,8 @@ class Session
     // sp_executesql: @stmt, @params (the declarations, not needed here), then the values.
     void Call(byte[] data, Tokens reply)
     {
-        var reader = new BinaryReader(new MemoryStream(data, SkipHeaders(data), data.Length - SkipHeaders(data)));
+        int start = SkipHeaders(data);
+        var reader = new BinaryReader(new MemoryStream(data, start, data.Length - start));
         ushort nameLength = reader.ReadUInt16();
         string procedure = nameLength == 0xFFFF ? (reader.ReadUInt16() == 10 ? "sp_executesql" : "?")
                                                 : Encoding.Unicode.GetString(reader.ReadBytes(nameLength * 2));
