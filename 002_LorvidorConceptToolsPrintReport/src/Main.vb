@@ -142,16 +142,16 @@ Public Class Main
         End If
     End Sub
 
-    Private Sub Main_Shown(sender As Object, e As EventArgs) Handles Me.Shown
+    Private Async Sub Main_Shown(sender As Object, e As EventArgs) Handles Me.Shown
         If Not _onError Then
             HideForm()
         Else
             ShowForm()
         End If
 
-        ' This runs on the UI thread. In polling mode it returns only after an exception, so
+        ' This runs on the UI thread. In polling mode the await ends only after an exception, so
         ' DisposeForm is reached otherwise only after a single pass.
-        PrintReports()
+        Await PrintReports()
 
         DisposeForm()
 
@@ -242,14 +242,14 @@ Public Class Main
     ''' Prints either the queued jobs that match the ids or the queue flag, or the single report
     ''' given on the command line.
     ''' </summary>
-    Private Sub PrintReports()
+    Private Async Function PrintReports() As Task
         If Not _onError Then
             Dim [loop] As Boolean
             Try
                 Dim connection As New Core.Settings.Objects.SqlClient.Connection(_connectionString)
                 Dim dbHandler As New Database.SqlClient.Handler(Log, connection) With {.RaiseError = True}
-                ' With a positive interval the queue is polled forever. Only an exception ends
-                ' the loop.
+                ' With a positive interval the queue is polled until an exception ends the loop
+                ' or the form is closed. The wait leaves the form and the tray menu answering.
                 [loop] = _interval > 0
 
                 Do
@@ -294,7 +294,7 @@ Public Class Main
                         Me.PrintReport(_report, _firm, _printer, _params, _terminal)
                     End If
                     If [loop] Then
-                        Thread.Sleep(_interval)
+                        Await Task.Delay(_interval)
                     End If
                 Loop While [loop]
             Catch ex As Exception
@@ -302,12 +302,12 @@ Public Class Main
 
             End Try
         End If
-    End Sub
+    End Function
 
     ''' <summary>
     ''' Finds the layout file for a report, sets its printer and parameters, and prints it
-    ''' without a dialog. Returns False when no layout file is found or an unexpected error
-    ''' occurs.
+    ''' without a dialog. Returns False when no layout file is found, the report is not
+    ''' printed or an unexpected error occurs.
     ''' </summary>
     Public Function PrintReport(report As String, firm As String, printer As String, params As String, terminal As Long, Optional id As Long = 0) As Boolean
         Dim reportFile As String = ""
@@ -397,7 +397,7 @@ Public Class Main
 
             End Using
 
-            Return True
+            Return report_done
 
         Catch ex As Exception
             Log.[Error](New Log.Message("Error on PrintReport!").Append("report", report).Append("firm", firm).Append("printer", printer).Append("params", params).Append("terminal", terminal.ToString()).Append("id", id.ToString()), ex)

@@ -58,6 +58,34 @@ Public Class PrintReportTests
         Return _db.Execute("SELECT PRSTA FROM TMP_PRT_REP WHERE RECORD_ID = @p0", id).Rows(0)(0)
     End Function
 
+    Private Declare Function XOpenDisplay Lib "libX11.so.6" (name As IntPtr) As IntPtr
+    Private Declare Function XDefaultRootWindow Lib "libX11.so.6" (display As IntPtr) As IntPtr
+    Private Declare Function XQueryTree Lib "libX11.so.6" (display As IntPtr, window As IntPtr, ByRef root As IntPtr, ByRef parent As IntPtr, ByRef children As IntPtr, ByRef count As Integer) As Integer
+    Private Declare Function XFetchName Lib "libX11.so.6" (display As IntPtr, window As IntPtr, ByRef name As IntPtr) As Integer
+    Private Declare Function XInternAtom Lib "libX11.so.6" (display As IntPtr, name As String, onlyIfExists As Boolean) As IntPtr
+    Private Declare Function XSendEvent Lib "libX11.so.6" (display As IntPtr, window As IntPtr, propagate As Boolean, mask As IntPtr, xEvent As Long()) As Integer
+    Private Declare Function XCloseDisplay Lib "libX11.so.6" (display As IntPtr) As Integer
+
+    ''' <summary>
+    ''' Closes the windows with the title given as a window manager does: a WM_DELETE_WINDOW message.
+    ''' </summary>
+    Private Shared Sub CloseWindow(title As String)
+        Dim display = XOpenDisplay(IntPtr.Zero), root, parent, children, name As IntPtr, count As Integer
+        XQueryTree(display, XDefaultRootWindow(display), root, parent, children, count)
+        For index = 0 To count - 1
+            Dim window = Runtime.InteropServices.Marshal.ReadIntPtr(children, index * IntPtr.Size)
+            If XFetchName(display, window, name) <> 0 AndAlso Runtime.InteropServices.Marshal.PtrToStringAnsi(name) = title Then
+                ' A ClientMessage (33) of format 32: WM_PROTOCOLS naming WM_DELETE_WINDOW.
+                Dim message(23) As Long
+                message(0) = 33 : message(4) = window.ToInt64() : message(6) = 32
+                message(5) = XInternAtom(display, "WM_PROTOCOLS", False).ToInt64()
+                message(7) = XInternAtom(display, "WM_DELETE_WINDOW", False).ToInt64()
+                XSendEvent(display, window, False, IntPtr.Zero, message)
+            End If
+        Next
+        XCloseDisplay(display)
+    End Sub
+
     <Fact>
     Public Sub PrintsTheReportNamedOnTheCommandLineAndCloses()
         Dim printed = Run($"{Connection} --report INV.rep --firm 01 --terminal 42 --printer P1 --params ""CUST;42|TYPE;A|broken""")
@@ -99,7 +127,7 @@ Public Class PrintReportTests
     <Fact>
     Public Sub ReadsTheQueueAgainEveryInterval()
         Dim first = Queue("INV", "02", "", "", 0)
-        Dim started = Start($"{Connection} --printqueue --interval 1")
+        Dim started = Start($"{Connection} --printqueue --interval 1 --log 4")
         Try
             Dim later As Integer = 0
             For wait = 1 To 100
@@ -110,9 +138,23 @@ Public Class PrintReportTests
             Assert.NotEqual(0, later)
             Assert.Equal(1, Status(later))
             Assert.False(started.Process.HasExited)
+
+            CloseWindow("Lorvidor Concept PrintReport")
+            Assert.True(started.Process.WaitForExit(10000), "PrintReport did not close while it waited")
         Finally
-            started.Process.Kill()
+            If Not started.Process.HasExited Then started.Process.Kill()
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub AQueuedRowWhoseLayoutCannotBeOpenedStaysPending()
+        Process.Start("ln", $"-s ""{Path.Combine(_layouts, "gone.rep")}"" ""{Path.Combine(_layouts, "LOST.rep")}""").WaitForExit()
+        Dim lost = Queue("LOST", "01", "", "", 0)
+
+        Assert.Empty(Run($"{Connection} --printqueue --log 4 -q"))
+
+        Assert.Equal(0, Status(lost))
+        Assert.Contains("Error printing report!" & vbLf & "report file: LOST.rep", EventLog(1))
     End Sub
 
     <Fact>
