@@ -299,7 +299,7 @@ Public MustInherit Class Warehouse
                     Call queryUpdate.Execute("WHERE RECORD_ID = {0}", idx)
                 Else
                     Dim queryInsert As New Concept.Database.SqlBuilder.Insert("A01_ART_SAU", Main.SqlHandler, azi, "A01", "_")
-                    queryInsert.Columns.Add("TPMAG", "M")
+                    queryInsert.Columns.Add("TPMAG", tpmag)
                     queryInsert.Columns.Add("CDMAG", cdmag)
                     queryInsert.Columns.Add("CDART", cdart)
                     queryInsert.Columns.Add("CDFMT", cdfmt)

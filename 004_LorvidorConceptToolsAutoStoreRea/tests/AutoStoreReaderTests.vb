@@ -85,17 +85,17 @@ Public Class AutoStoreReaderTests
         _db.Execute("INSERT INTO A01_UBI_MAG (CDUBI, CDMAG, UBAUT) VALUES ('OLD', '01', 1)")
         _db.Execute("INSERT INTO A01_ART_SAU (TPMAG, CDMAG, CDART, CDFMT, SQLAV, CDUBI, SUGIA) VALUES ('M', '01', 'S1', '3000X1500', -1, 'OLD', 4)")
         File.WriteAllText(Path.Combine(_folder, "stock.xml"),
-            "<PPSExport><Store><StorageLocation><Stock><Container StockCarrierIdentNo=""A12"">" &
-            "<SingleStock StockIdentNo=""2.5PLY_X""><StorageLocation>A000012</StorageLocation><StockCarrierIdentNo>C7</StockCarrierIdentNo><Quantity Unit=""Stk"">2.000000000</Quantity></SingleStock>" &
-            "<SingleStock StockIdentNo=""UNKNOWN""><StorageLocation>A000012</StorageLocation><StockCarrierIdentNo>C8</StockCarrierIdentNo><Quantity Unit=""Stk"">1.000000000</Quantity></SingleStock>" &
+            "<PPSExport><Store Description=""Pulpit 1""><StorageLocation Description=""Area A000012""><Stock><Container StockCarrierIdentNo=""C7"">" &
+            "<SingleStock StockIdentNo=""2.5PLY_X""><Quantity Unit=""Stk"">2.000000000</Quantity><AdjustmentDate>2023-08-09T08:58:15</AdjustmentDate></SingleStock>" &
+            "<SingleStock StockIdentNo=""UNKNOWN""><Quantity Unit=""Stk"">1.000000000</Quantity></SingleStock>" &
             "</Container></Stock></StorageLocation></Store></PPSExport>")
 
         Run()
 
         Assert.False(File.Exists(Path.Combine(_folder, "stock.xml")))
         Assert.Single(Directory.GetFiles(Path.Combine(_folder, "_processed", DateTime.Now.ToString("yyyy"), DateTime.Now.ToString("yyyyMMdd")), "stock_*.xml"))
-        Assert.Equal({"A000012-C7", "01", True}, Values("SELECT CDUBI, CDMAG, UBAUT FROM A01_UBI_MAG WHERE CDUBI <> 'OLD'"))
-        Assert.Equal({"A000012-C7", "S1", "3000X1500", 2}, Values("SELECT CDUBI, CDART, CDFMT, SUGIA FROM A01_ART_SAU"))
+        Assert.Equal({"Area A000012-C7", "01", True}, Values("SELECT CDUBI, CDMAG, UBAUT FROM A01_UBI_MAG WHERE CDUBI <> 'OLD'"))
+        Assert.Equal({"Area A000012-C7", "S1", "3000X1500", 2}, Values("SELECT CDUBI, CDART, CDFMT, SUGIA FROM A01_ART_SAU"))
     End Sub
 
     <Fact>

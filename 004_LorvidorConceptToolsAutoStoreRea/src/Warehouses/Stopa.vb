@@ -420,12 +420,11 @@ Namespace Warehouses
                                 ' are skipped without a log entry. A SingleStock without a
                                 ' StockIdentNo attribute throws and ends the file.
                                 If GetSheetInfo(Me(configurationIndex, "AZI", ""), [Single].Attributes("StockIdentNo").Value, newUbi, newStatus, True) Then
-                                    ' The XmlNode indexer returns the first child element with
-                                    ' that name, or Nothing; on Nothing, InnerText throws and the
-                                    ' Catch below returns 0 for the whole file, after any clearing
-                                    ' has already run.
-                                    Dim newUbiNumber = $"{[Single]("StorageLocation").InnerText}-{[Single]("StockCarrierIdentNo").InnerText}"
-                                    Dim quantity As Double = Convert.ToDouble([Single]("Quantity").InnerText.Replace(CChar("."), CChar(",")))
+                                    ' The location is named by its StorageLocation's description
+                                    ' and its Container's carrier. The quantity is written with a
+                                    ' dot, whatever the culture.
+                                    Dim newUbiNumber = $"{storageLocation.Attributes("Description").Value}-{Container.Attributes("StockCarrierIdentNo").Value}"
+                                    Dim quantity As Double = Convert.ToDouble([Single]("Quantity").InnerText, Globalization.CultureInfo.InvariantCulture)
                                     If CreaterUbi(Me(configurationIndex, "AZI", ""), Me(configurationIndex, "MAG", ""), newUbiNumber, newUbiNumber, WarehouseName, True) Then
                                         ' Convert.ToInt32 rounds to the nearest even integer, so a
                                         ' quantity of 2.5 is written as 2 and 3.5 as 4.
