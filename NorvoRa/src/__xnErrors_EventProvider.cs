@@ -14,10 +14,8 @@ namespace NorvoRa
 
         void Init()
         {
-            IConnectionPoint pCP = null;
-            Guid guid = new Guid(new byte[] { 0xa8, 0x12, 0xba, 0x64, 0x0e, 0xdb, 0x01,     0x4d, 0xb9,  0x16,   0xe5,   0xa8,   0x19,   0x99,   0x57,0xa6 });
-            m_ConnectionPointContainer.FindConnectionPoint(ref guid, out pCP);
-            m_ConnectionPoint = (System.Runtime.InteropServices.ComTypes.IConnectionPoint) pCP;
+            Guid guid = typeof(__xnErrors).GUID;
+            m_ConnectionPointContainer.FindConnectionPoint(ref guid, out m_ConnectionPoint);
             m_aEventSinkHelpers = new ArrayList();
         }
         

@@ -12,7 +12,7 @@ namespace WelraVan
 	[ComImport()]
 	[Guid("A666F83D-1235-4673-8B5C-1FFCD747A253")]
 	[InterfaceType(ComInterfaceType.InterfaceIsIDispatch)]
-	[TypeLibType((short)4240)]
+	[TypeLibType(4240)]
 	public interface __xnDialogs
 	{
 		

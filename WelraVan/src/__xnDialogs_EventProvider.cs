@@ -126,11 +126,8 @@ namespace WelraVan
 
 		private void Init()
 		{
-			System.Runtime.InteropServices.ComTypes.IConnectionPoint pConnectionPoint;
-			pConnectionPoint = null;
-			System.Guid _uuid = new System.Guid(new byte[] {0x3D,0xF8,0x66,0xA6,0x35,0x12,0x73,0x46,0x8B,0x5C,0x1F,0xFC,0xD7,0x47,0xA2,0x53});
-			m_ConnectionPointContainer.FindConnectionPoint(ref _uuid,out pConnectionPoint);
-			m_ConnectionPoint = (System.Runtime.InteropServices.ComTypes.IConnectionPoint)pConnectionPoint;
+			System.Guid _uuid = typeof(__xnDialogs).GUID;
+			m_ConnectionPointContainer.FindConnectionPoint(ref _uuid,out m_ConnectionPoint);
 		
 			m_aEventSinkHelpers = new ArrayList();
 		}

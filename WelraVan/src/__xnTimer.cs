@@ -12,7 +12,7 @@ namespace WelraVan
 	[ComImport()]
 	[Guid("2FF7E3A6-9E05-4130-B41D-43D604C0FD93")]
 	[InterfaceType(ComInterfaceType.InterfaceIsIDispatch)]
-	[TypeLibType((short)4240)]
+	[TypeLibType(4240)]
 	public interface __xnTimer
 	{
 		

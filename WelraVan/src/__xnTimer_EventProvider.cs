@@ -59,11 +59,8 @@ namespace WelraVan
 
         private void Init()
         {
-			System.Runtime.InteropServices.ComTypes.IConnectionPoint pConnectionPoint;
-			pConnectionPoint = null;
-			System.Guid _uuid = new System.Guid(new byte[] {0xA6,0xE3,0xF7,0x2F,0x05,0x9E,0x30,0x41,0xB4,0x1D,0x43,0xD6,0x04,0xC0,0xFD,0x93});
-			m_ConnectionPointContainer.FindConnectionPoint(ref _uuid,out pConnectionPoint);
-			m_ConnectionPoint = (System.Runtime.InteropServices.ComTypes.IConnectionPoint)pConnectionPoint;
+			System.Guid _uuid = typeof(__xnTimer).GUID;
+			m_ConnectionPointContainer.FindConnectionPoint(ref _uuid,out m_ConnectionPoint);
 
             m_aEventSinkHelpers = new ArrayList();
         }

@@ -4,7 +4,7 @@ namespace WelraVan
     using System.Runtime.InteropServices;
     using System.Runtime.CompilerServices;
 
-    [System.Runtime.InteropServices.TypeLibType((System.Int16)(4304))]
+    [System.Runtime.InteropServices.TypeLibType(4304)]
     [System.Runtime.InteropServices.Guid("AE4B3887-47E4-47F4-9710-1E6A95CE4387")]
     [ComImport]
     public interface _xnGuiXP

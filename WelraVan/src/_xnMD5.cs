@@ -4,7 +4,7 @@ namespace WelraVan
     using System.Runtime.InteropServices;
     using System.Runtime.CompilerServices;
 
-    [System.Runtime.InteropServices.TypeLibType((System.Int16)(4304))]
+    [System.Runtime.InteropServices.TypeLibType(4304)]
     [System.Runtime.InteropServices.Guid("F980907D-46CD-46CA-8E7A-A763A5FE4BE0")]
     [ComImport]
     public interface _xnMD5
