@@ -103,11 +103,11 @@ Public MustInherit Class Warehouse
     ''' </summary>
     Protected Default ReadOnly Property ReadConfig(index As Integer, configName As String, Optional [default] As String = "") As String
         Get
-            Dim out As Dictionary(Of String, String) = Nothing
-            If _config.TryGetValue(index, out) Then
-                Dim which As String = ""
-                If out.TryGetValue(configName, which) Then
-                    Return which
+            Dim slot As Dictionary(Of String, String) = Nothing
+            If _config.TryGetValue(index, slot) Then
+                Dim value As String = ""
+                If slot.TryGetValue(configName, value) Then
+                    Return value
                 End If
             End If
             Return [default]
@@ -119,17 +119,17 @@ Public MustInherit Class Warehouse
     ''' then persists it.
     ''' </summary>
     Protected Sub UpdateConfig(index As Integer, configName As String, value As String)
-        Dim out As Dictionary(Of String, String) = Nothing
-        If _config.TryGetValue(index, out) Then
-            If out.ContainsKey(configName) Then
-                out(configName) = value
+        Dim slot As Dictionary(Of String, String) = Nothing
+        If _config.TryGetValue(index, slot) Then
+            If slot.ContainsKey(configName) Then
+                slot(configName) = value
             Else
-                out.Add(configName, value)
+                slot.Add(configName, value)
             End If
         Else
-            out = New Dictionary(Of String, String)
-            out.Add(configName, value)
-            _config.Add(index, out)
+            slot = New Dictionary(Of String, String)
+            slot.Add(configName, value)
+            _config.Add(index, slot)
         End If
         ' The saved key uses the same layout the constructor reads back. ToString("00") turns
         ' 3 into "03". An index below 0 or above 99 is saved but is never matched by the
@@ -285,18 +285,18 @@ Public MustInherit Class Warehouse
                 queryCheck.Parameters.Add("@CDFMT", cdfmt)
                 queryCheck.Parameters.Add("@SQLAV", -1)
 
-                Dim sum = queryCheck.ExecuteScalar(azi)
+                Dim found = queryCheck.ExecuteScalar(azi)
                 ' DirectCast needs RECORD_ID to come back as a boxed Integer; any other type
                 ' raises, and the method returns False. No match gives 0, which selects the
                 ' insert branch.
-                Dim idx As Integer = DirectCast(If(sum IsNot Nothing AndAlso sum IsNot DBNull.Value, sum, 0), Integer)
+                Dim recordId As Integer = DirectCast(If(found IsNot Nothing AndAlso found IsNot DBNull.Value, found, 0), Integer)
 
-                If idx > 0 Then
+                If recordId > 0 Then
                     Dim queryUpdate As New Concept.Database.SqlBuilder.Update("A01_ART_SAU", Main.SqlHandler, azi, "A01", "_")
                     ' The quantity is replaced, not added to the existing value.
                     queryUpdate.Columns.Add("SUGIA", qta)
 
-                    Call queryUpdate.Execute("WHERE RECORD_ID = {0}", idx)
+                    Call queryUpdate.Execute("WHERE RECORD_ID = {0}", recordId)
                 Else
                     Dim queryInsert As New Concept.Database.SqlBuilder.Insert("A01_ART_SAU", Main.SqlHandler, azi, "A01", "_")
                     queryInsert.Columns.Add("TPMAG", tpmag)

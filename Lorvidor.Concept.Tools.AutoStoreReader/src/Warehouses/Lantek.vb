@@ -204,7 +204,7 @@ Namespace Warehouses
                     If dataTable.Rows.Count > 0 Then
                         For Each row As DataRow In dataTable.Rows
 
-                            Dim sau As String = row("PrdRef").ToString
+                            Dim cdart As String = row("PrdRef").ToString
                             ' The conversion uses the current culture. A value that cannot be
                             ' parsed throws and ends the whole read with False, after any clearing
                             ' has already happened.
@@ -227,14 +227,13 @@ Namespace Warehouses
 
                                 ' OrElse short-circuits, so the article is created only when it
                                 ' does not exist yet.
-                                If ArticleExist(aziRif, sau) OrElse
-                                CreateArticleSheet(aziRif, sau, description, mtrRif, quota, WarehouseName) Then
+                                If ArticleExist(aziRif, cdart) OrElse
+                                CreateArticleSheet(aziRif, cdart, description, mtrRif, quota, WarehouseName) Then
 
-                                    Dim arcrif As String = aziRif
-                                    Dim fmt As String = String.Empty
+                                    Dim cdext As String = String.Empty
                                     Dim desFmt As String
                                     Dim peso As Double
-                                    If Not GetSheetInfo(arcrif, fmt, sau, formato, False) Then
+                                    If Not GetSheetInfo(aziRif, cdext, cdart, formato, False) Then
                                         ' For example, 3000 x 1500 x 3 with weight 7.85 gives
                                         ' 105975000 / 100000 = 1059.75.
                                         peso = (length * width * quota * weight) / 100000
@@ -242,7 +241,7 @@ Namespace Warehouses
                                         ' For example, material "M1" with 3000, 1500 and 3 gives
                                         ' "M1-3000x1500x3". It uses a lowercase x, unlike formato.
                                         desFmt = String.Format("{0}-{1}x{2}x{3}", mtrRif, length.ToString(), width.ToString(), quota.ToString())
-                                        If Not CreateSheetFormat(aziRif, sau, length, width, formato, abbreviation, peso, desFmt, WarehouseName, String.Empty) Then
+                                        If Not CreateSheetFormat(aziRif, cdart, length, width, formato, abbreviation, peso, desFmt, WarehouseName, String.Empty) Then
                                             ' Without a sheet format the location is not written
                                             ' for this row. The remaining rows still continue.
                                             Continue For
@@ -253,12 +252,12 @@ Namespace Warehouses
                                     ' The location code and its description are both the
                                     ' configured prefix plus LocRef. This is the same PREFIX_UBI
                                     ' that is passed to the clearing calls.
-                                    Dim orl As String = prefix_ubi & row("LocRef").ToString
+                                    Dim cdubi As String = prefix_ubi & row("LocRef").ToString
 
-                                    If CreaterUbi(aziRif, MagRif, orl, orl, WarehouseName, True) Then
+                                    If CreaterUbi(aziRif, MagRif, cdubi, cdubi, WarehouseName, True) Then
                                         ' StockQ must be an integer text. A decimal quantity
                                         ' throws and ends the read.
-                                        WriteDetUbi(aziRif, MagRif, orl, sau, Convert.ToInt32(row("StockQ").ToString()), "M", formato)
+                                        WriteDetUbi(aziRif, MagRif, cdubi, cdart, Convert.ToInt32(row("StockQ").ToString()), "M", formato)
                                     End If
                                 End If
                             Else

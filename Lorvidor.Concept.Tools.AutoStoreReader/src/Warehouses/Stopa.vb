@@ -214,21 +214,21 @@ Namespace Warehouses
             Try
                 ' The start time is taken before the query and stored as LASTWRITE, so articles
                 ' changed while this export runs are picked up again next time.
-                Dim _startProcessDate = Now
+                Dim startProcessDate = Now
                 Dim treated As Integer = 0
 
                 ' Build file name (if required)
                 Dim xmlMasterData As String = Path.Combine(Me(configurationIndex, "PATH_DEST", ""), "tmp", $"{MastarDataFileName}_{Format(DateTime.Now, "yyyyMMddHHmmss")}.xml")
 
-                Dim _lastWriteDate As DateTime
+                Dim lastWriteDate As DateTime
                 If Me(configurationIndex, "LASTWRITE", "").Trim.Length > 0 Then
                     ' LASTWRITE is parsed with the current culture and is written with the same
                     ' culture through ToString below; both sides must run under the same culture.
-                    _lastWriteDate = Convert.ToDateTime(Me(configurationIndex, "LASTWRITE", "").ToString)
+                    lastWriteDate = Convert.ToDateTime(Me(configurationIndex, "LASTWRITE", "").ToString)
                 Else
                     ' Without a LASTWRITE, this early fixed date makes the first run export every
                     ' matching article.
-                    _lastWriteDate = New DateTime(2000, 1, 1)
+                    lastWriteDate = New DateTime(2000, 1, 1)
                 End If
 
                 Dim dt As DataTable = Nothing
@@ -251,7 +251,7 @@ Namespace Warehouses
                         .Sql.AppendLine("WHERE FMT.DTINS >= @LASTDATE")
                         .Sql.AppendLine("OR FMT.DTMDF >= @LASTDATE")
 
-                        .Parameters.Add("LASTDATE", _lastWriteDate)
+                        .Parameters.Add("LASTDATE", lastWriteDate)
 
                         dt = qArt.Execute(Me(configurationIndex, "AZI", ""))
                     End With
@@ -289,7 +289,7 @@ Namespace Warehouses
                     xmlHeader.Save(xmlMasterData)
                     File.Move(xmlMasterData, Path.Combine(Me(configurationIndex, "PATH_DEST", ""), Path.GetFileName(xmlMasterData)))
 
-                    UpdateConfig(configurationIndex, "LASTWRITE", _startProcessDate.ToString)
+                    UpdateConfig(configurationIndex, "LASTWRITE", startProcessDate.ToString)
                 End If
 
                 If treated > 0 Then
@@ -314,26 +314,26 @@ Namespace Warehouses
                 ' The FILE_FILTER default is never used for a valid configuration, because the
                 ' constructor rejects READ configurations without a filter. A missing source
                 ' folder throws and returns False.
-                For Each Ffile In Directory.GetFiles(sourceFolder,
+                For Each sourceFile In Directory.GetFiles(sourceFolder,
                                          Me(configurationIndex, "FILE_FILTER", "*.txt"),
                                          SearchOption.TopDirectoryOnly)
                     Dim newFolder = Path.Combine(Path.Combine(Path.Combine(sourceFolder, "_processed"), DateTime.Now.ToString("yyyy")), DateTime.Now.ToString("yyyyMMdd"))
                     Directory.CreateDirectory(newFolder)
                     ' The timestamp suffix keeps archive names unique, e.g. stock.txt becomes
                     ' stock_yyyyMMdd_HHmmss.txt.
-                    newFolder = Path.Combine(newFolder, $"{Path.GetFileNameWithoutExtension(Ffile)}_{DateTime.Now.ToString("yyyyMMdd_HHmmss")}{Path.GetExtension(Ffile)}")
+                    newFolder = Path.Combine(newFolder, $"{Path.GetFileNameWithoutExtension(sourceFile)}_{DateTime.Now.ToString("yyyyMMdd_HHmmss")}{Path.GetExtension(sourceFile)}")
 
                     ' The file is archived before it is read, and the source is deleted only after
                     ' the copy succeeded. A failed copy leaves the file in place for the next run.
-                    If Core.IO.File.Copy(Main.Log, Ffile, newFolder, 5) Then
-                        File.Delete(Ffile)
+                    If Core.IO.File.Copy(Main.Log, sourceFile, newFolder, 5) Then
+                        File.Delete(sourceFile)
 
                         ' Parsing reads the archived copy, since the source file was deleted on
                         ' the line above.
                         readed += ReadFile(configurationIndex, newFolder)
                     Else
                         Main.Log.Warning(New Message("Problems copying the file to be processed at the destination").
-                                    Append("source file", Ffile).
+                                    Append("source file", sourceFile).
                                     Append("destination", newFolder))
                     End If
                 Next
@@ -349,10 +349,10 @@ Namespace Warehouses
 
         Private Function ReadFile(configurationIndex As Integer, inputFile As String) As Integer
             Try
-                Dim xmlReader As New XmlDocument()
+                Dim stockDocument As New XmlDocument()
                 Dim mvtCount As Integer = 0
 
-                xmlReader.LoadXml(File.ReadAllText(inputFile))
+                stockDocument.LoadXml(File.ReadAllText(inputFile))
 
                 ' The clears run once per file and only after LoadXml has succeeded, so a file
                 ' that is not well-formed XML leaves the stored locations untouched.
@@ -401,7 +401,7 @@ Namespace Warehouses
                 '< /Store></PPSExport>
 
 
-                For Each storageLocation As XmlNode In xmlReader.SelectNodes("PPSExport/Store/StorageLocation")
+                For Each storageLocation As XmlNode In stockDocument.SelectNodes("PPSExport/Store/StorageLocation")
                     ' <Container StockCarrierIdentNo = "A000000A00012">
                     '     <SingleStock Description="Bogen, PLY, 2.5X1.22X2.44M, MS235JR" StockIdentNo="2.5PLY_1.22X2.44WSHD36_MS235JR_10094948">
                     '         <Quantity Unit = "Stk">1.000000000</Quantity>
@@ -412,23 +412,23 @@ Namespace Warehouses
 
                     For Each Stock As XmlNode In storageLocation.SelectNodes("Stock")
                         For Each Container As XmlNode In Stock.SelectNodes("Container")
-                            For Each [Single] As XmlNode In Container.SelectNodes("SingleStock")
-                                Dim newUbi As String = ""
-                                Dim newStatus As String = ""
+                            For Each singleStock As XmlNode In Container.SelectNodes("SingleStock")
+                                Dim cdart As String = ""
+                                Dim cdfmt As String = ""
 
                                 ' Only stock idents that GetSheetInfo accepts are booked; others
                                 ' are skipped without a log entry. A SingleStock without a
                                 ' StockIdentNo attribute throws and ends the file.
-                                If GetSheetInfo(Me(configurationIndex, "AZI", ""), [Single].Attributes("StockIdentNo").Value, newUbi, newStatus, True) Then
+                                If GetSheetInfo(Me(configurationIndex, "AZI", ""), singleStock.Attributes("StockIdentNo").Value, cdart, cdfmt, True) Then
                                     ' The location is named by its StorageLocation's description
                                     ' and its Container's carrier. The quantity is written with a
                                     ' dot, whatever the culture.
                                     Dim newUbiNumber = $"{storageLocation.Attributes("Description").Value}-{Container.Attributes("StockCarrierIdentNo").Value}"
-                                    Dim quantity As Double = Convert.ToDouble([Single]("Quantity").InnerText, Globalization.CultureInfo.InvariantCulture)
+                                    Dim quantity As Double = Convert.ToDouble(singleStock("Quantity").InnerText, Globalization.CultureInfo.InvariantCulture)
                                     If CreaterUbi(Me(configurationIndex, "AZI", ""), Me(configurationIndex, "MAG", ""), newUbiNumber, newUbiNumber, WarehouseName, True) Then
                                         ' Convert.ToInt32 rounds to the nearest even integer, so a
                                         ' quantity of 2.5 is written as 2 and 3.5 as 4.
-                                        WriteDetUbi(Me(configurationIndex, "AZI", ""), Me(configurationIndex, "MAG", ""), newUbiNumber, newUbi, Convert.ToInt32(quantity), "M", newStatus)
+                                        WriteDetUbi(Me(configurationIndex, "AZI", ""), Me(configurationIndex, "MAG", ""), newUbiNumber, cdart, Convert.ToInt32(quantity), "M", cdfmt)
                                     End If
                                     ' This counts every sheet that GetSheetInfo recognised, even
                                     ' when CreaterUbi returned False and nothing was written.
