@@ -143,6 +143,9 @@ Public Class Main
     End Sub
 
     Private Async Sub Main_Shown(sender As Object, e As EventArgs) Handles Me.Shown
+        ' Mono raises Shown again when ShowForm runs inside this handler. The work below runs
+        ' once, as on .NET, which raises Shown once.
+        RemoveHandler Me.Shown, AddressOf Main_Shown
         If Not _onError Then
             HideForm()
         Else

@@ -172,6 +172,13 @@ Public Class PrintReportTests
     End Sub
 
     <Fact>
+    Public Sub QuitClosesAfterAnErrorInTheFirstPass()
+        Assert.Empty(Run($"-c ""Server=127.0.0.1,1;Database=Concept;User ID=sa;Password=any;Connect Timeout=2"" -d ""{_layouts}"" --printqueue -q"))
+
+        Assert.Contains("Errors finding reports to print!", EventLog(1))
+    End Sub
+
+    <Fact>
     Public Sub TheWindowStaysOpenOnAnErrorAndAboveInformation()
         Dim onError = Start($"-d ""{_layouts}"" --report INV --firm 01")
         Dim verbose = Start($"{Connection} --report INV --firm 02 --log 4")
